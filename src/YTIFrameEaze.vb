@@ -55,7 +55,8 @@ Public Class YTIFrameEaze
             Dim iframe As New HtmlGenericControl("iframe")
             iframe.Attributes.Add("src", VideoUrl)
             If AllowFullScreen Is WebControls.AllowFullScreenParameter.Yes Then
-                iframe.Attributes.Add("allowfullscreen", Nothing)
+                ' An attribute collection drops a Nothing value; an empty one is still written.
+                iframe.Attributes.Add("allowfullscreen", String.Empty)
             End If
             iframe.Attributes.Add("frameborder", "0")
             ' Invariant culture keeps fractional sizes such as 337.5px written with a dot.
