@@ -9,15 +9,9 @@ Imports System.Web.UI.HtmlControls
 Public Class YTIFrameEaze
     Inherits YTEazeBase
 
-    Public Sub New()
-        If Not EncloseInDiv Then
-            Attributes("frameborder") = "0"
-        End If
-    End Sub
-
     ''' <summary>
-    ''' A bare iframe carries src and style itself; an enclosed one is a child control inside
-    ''' the div.
+    ''' A bare iframe carries src, frameborder and style itself; an enclosed one is a child
+    ''' control inside the div.
     ''' </summary>
     Protected Overrides ReadOnly Property TagKey() As System.Web.UI.HtmlTextWriterTag
         Get
@@ -35,6 +29,7 @@ Public Class YTIFrameEaze
             If AllowFullScreen Is AllowFullScreenParameter.Yes Then
                 writer.AddAttribute("allowfullscreen", Nothing)
             End If
+            writer.AddAttribute("frameborder", "0")
         End If
         MyBase.AddAttributesToRender(writer)
     End Sub

@@ -9,14 +9,8 @@ Imports System.Web.UI.HtmlControls
 Public Class YTObjectEaze
     Inherits YTEazeBase
 
-    Public Sub New()
-        If Not EncloseInDiv Then
-            Attributes("type") = "application/x-shockwave-flash"
-        End If
-    End Sub
-
     ''' <summary>
-    ''' A bare object tag carries data and style itself; an enclosed one is a child control
+    ''' A bare object tag carries type, data and style itself; an enclosed one is a child control
     ''' inside the div.
     ''' </summary>
     Protected Overrides ReadOnly Property TagKey() As System.Web.UI.HtmlTextWriterTag
@@ -31,6 +25,7 @@ Public Class YTObjectEaze
 
     Protected Overrides Sub AddAttributesToRender(ByVal writer As System.Web.UI.HtmlTextWriter)
         If Not EncloseInDiv Then
+            writer.AddAttribute("type", "application/x-shockwave-flash")
             writer.AddAttribute("data", VideoUrl)
         End If
         MyBase.AddAttributesToRender(writer)
