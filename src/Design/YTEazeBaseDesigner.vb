@@ -9,6 +9,8 @@ Namespace Design
         Public Overrides Sub OnComponentChanged(sender As Object, ce As System.ComponentModel.Design.ComponentChangedEventArgs)
             MyBase.OnComponentChanged(sender, ce)
             Dim dowork As Boolean
+            ' A change of the whole component has no member.
+            If ce.Member Is Nothing Then Return
             If ce.Member.Name = "Width" Then
                 dowork = True
                 ' Aspect is read through TypeDescriptor because the component is only known as
