@@ -501,12 +501,12 @@ Category("Video Parameters"), _
             End If
             Dim sb As New System.Text.StringBuilder()
             Dim kvp = kvps(0)
-            ' Keys and values are joined exactly as given.
-            sb.AppendFormat("{0}={1}", kvp.Key, kvp.Value)
+            ' Values are URL-encoded, so an ampersand or space in one stays inside it.
+            sb.AppendFormat("{0}={1}", kvp.Key, System.Web.HttpUtility.UrlEncode(kvp.Value))
             If kvps.Count > 1 Then
                 For i As Integer = 1 To kvps.Count - 1
                     kvp = kvps(i)
-                    sb.AppendFormat("&{0}={1}", kvp.Key, kvp.Value)
+                    sb.AppendFormat("&{0}={1}", kvp.Key, System.Web.HttpUtility.UrlEncode(kvp.Value))
                 Next
             End If
             Return sb.ToString()
