@@ -14,7 +14,7 @@ Public Class PlayerTests
         Assert.Contains("<iframe src=""" & Url & """ allowfullscreen="""" frameborder=""0"" style=""width:640px;height:360px;""></iframe>", enclosed)
 
         Dim bare As String = Render(FromMarkup(Of YTIFrameEaze)("VideoId=abc123", "EncloseInDiv=false"))
-        Assert.StartsWith("<iframe src=""" & Url & """ allowfullscreen style=""height:360px;width:640px;"">", bare)
+        Assert.StartsWith("<iframe src=""" & Url & """ allowfullscreen frameborder=""0"" style=""height:360px;width:640px;"">", bare)
         Assert.DoesNotContain("<div", bare)
 
         Assert.DoesNotContain("allowfullscreen", Render(FromMarkup(Of YTIFrameEaze)("AllowFullScreen=No")))
@@ -29,7 +29,7 @@ Public Class PlayerTests
         Assert.Contains("<object type=""application/x-shockwave-flash"" data=""" & Url & """ style=""width:640px;height:360px;"">" & params & "</object>", enclosed)
 
         Dim bare As String = Render(FromMarkup(Of YTObjectEaze)("VideoId=abc123", "EncloseInDiv=false"))
-        Assert.StartsWith("<object data=""" & Url & """ style=""height:360px;width:640px;"">", bare)
+        Assert.StartsWith("<object type=""application/x-shockwave-flash"" data=""" & Url & """ style=""height:360px;width:640px;"">", bare)
         Assert.Contains(params, bare)
 
         Assert.Contains("<param name=""allowFullScreen"" value=""false"" />", Render(FromMarkup(Of YTObjectEaze)("AllowFullScreen=No")))
@@ -44,7 +44,7 @@ Public Class PlayerTests
             "ProgressBarColor=White", "Theme=Light", "PlayerApiId=p1", "PlayList=a,b", "StartTime=30", "Origin=http://127.0.0.1")
         Assert.Equal("http://www.youtube.com/v/abc123?version=3&fs=0&iv_load_policy=3&autohide=1&autoplay=1&modestbranding=1" &
             "&cc_load_policy=1&controls=0&showinfo=0&enablejsapi=1&disablekb=1&rel=0&loop=1&color=white&theme=light" &
-            "&playerapiid=p1&playlist=a,b&start=30&origin=http://127.0.0.1", player.VideoUrl)
+            "&playerapiid=p1&playlist=a%2cb&start=30&origin=http%3a%2f%2f127.0.0.1", player.VideoUrl)
     End Sub
 
     <Fact>
