@@ -32,25 +32,25 @@ Public MustInherit Class YTEazeBase
         ' last and takes precedence where both are understood.
         Dim radius As BorderRadius = BorderRadius
         If radius <> WebControls.BorderRadius.Empty Then
-            Dim radstr As String = radius.ToString(Nothing, Globalization.CultureInfo.InvariantCulture, True)
+            Dim radiusCss As String = radius.ToString(Nothing, Globalization.CultureInfo.InvariantCulture, True)
             If Me.RenderLegacyStyle("-moz-border-radius") Then
-                writer.AddStyleAttribute("-moz-border-radius", radstr)
+                writer.AddStyleAttribute("-moz-border-radius", radiusCss)
             End If
             If Me.RenderLegacyStyle("-webkit-border-radius") Then
-                writer.AddStyleAttribute("-webkit-border-radius", radstr)
+                writer.AddStyleAttribute("-webkit-border-radius", radiusCss)
             End If
-            writer.AddStyleAttribute("border-radius", radstr)
+            writer.AddStyleAttribute("border-radius", radiusCss)
         End If
         Dim shadowValue As BoxShadow = Me.Shadow
         If shadowValue <> WebControls.BoxShadow.Empty Then
-            Dim shadst As String = shadowValue.ToString(Nothing, Globalization.CultureInfo.InvariantCulture, True)
+            Dim shadowCss As String = shadowValue.ToString(Nothing, Globalization.CultureInfo.InvariantCulture, True)
             If Me.RenderLegacyStyle("-moz-box-shadow") Then
-                writer.AddStyleAttribute("-moz-box-shadow", shadst)
+                writer.AddStyleAttribute("-moz-box-shadow", shadowCss)
             End If
             If Me.RenderLegacyStyle("-webkit-box-shadow") Then
-                writer.AddStyleAttribute("-webkit-box-shadow", shadst)
+                writer.AddStyleAttribute("-webkit-box-shadow", shadowCss)
             End If
-            writer.AddStyleAttribute("box-shadow", shadst)
+            writer.AddStyleAttribute("box-shadow", shadowCss)
         End If
         ' Custom styles are added before the base adds its own attributes and styles.
         MyBase.AddAttributesToRender(writer)
@@ -157,8 +157,8 @@ Public MustInherit Class YTEazeBase
             If String.IsNullOrEmpty(url) Then
                 Dim args As ParameterCollection = New ParameterCollection()
                 Me.AddUrlParameters(args)
-                Dim pstr As String = args.ToString()
-                url = String.Format("http://www.youtube.com/v/{0}{1}", VideoId, If(pstr Is Nothing, "", "?" & pstr))
+                Dim query As String = args.ToString()
+                url = String.Format("http://www.youtube.com/v/{0}{1}", VideoId, If(query Is Nothing, "", "?" & query))
                 ViewState("VideoUrl") = url
             End If
             Return url
@@ -460,9 +460,9 @@ Category("Video Parameters"), _
     Private Sub SetHeightFromWidth(newWidth As Unit)
         Dim aspRatio = Aspect
         If aspRatio <> WebControls.AspectRatio.Free Then
-            Dim ratio = If(aspRatio = WebControls.AspectRatio.R16_9, 16, 4)
-            Dim n = If(aspRatio = WebControls.AspectRatio.R16_9, 9, 3)
-            Dim h As Double = newWidth.Value / ratio * n
+            Dim widthPart = If(aspRatio = WebControls.AspectRatio.R16_9, 16, 4)
+            Dim heightPart = If(aspRatio = WebControls.AspectRatio.R16_9, 9, 3)
+            Dim h As Double = newWidth.Value / widthPart * heightPart
             ' ControlStyle.Height is written directly because the Height setter ignores values
             ' when the aspect is not Free.
             ControlStyle.Height = New Unit(h, newWidth.Type)
