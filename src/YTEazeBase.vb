@@ -494,18 +494,17 @@ Category("Video Parameters"), _
         End Sub
 
         Public Overrides Function ToString() As String
-            Dim kvps As List(Of KeyValuePair(Of String, String)) = _List
-            If kvps.Count = 0 Then
+            If _List.Count = 0 Then
                 ' Nothing rather than an empty string, so VideoUrl can omit the "?".
                 Return Nothing
             End If
             Dim sb As New System.Text.StringBuilder()
-            Dim kvp = kvps(0)
+            Dim kvp = _List(0)
             ' Values are URL-encoded, so an ampersand or space in one stays inside it.
             sb.AppendFormat("{0}={1}", kvp.Key, System.Web.HttpUtility.UrlEncode(kvp.Value))
-            If kvps.Count > 1 Then
-                For i As Integer = 1 To kvps.Count - 1
-                    kvp = kvps(i)
+            If _List.Count > 1 Then
+                For i As Integer = 1 To _List.Count - 1
+                    kvp = _List(i)
                     sb.AppendFormat("&{0}={1}", kvp.Key, System.Web.HttpUtility.UrlEncode(kvp.Value))
                 Next
             End If
