@@ -168,7 +168,7 @@ Public MustInherit Class YTEazeBase
     <Description("Determines whether a button is displayed in the control area that allows the video to be maximized to the size of the screen. This property is ignored if the 'ControlsVisibility' property is set to 'Hide' or if the player is loaded into another SWF."), _
 Category("Video Parameters"), _
     DefaultValue(GetType(AllowFullScreenParameter), "Yes")> _
-    Public Property [AllowFullScreen]() As AllowFullScreenParameter
+    Public Property AllowFullScreen() As AllowFullScreenParameter
         Get
             Return GetViewState(Of AllowFullScreenParameter)("AllowFullScreen", Web.UI.WebControls.AllowFullScreenParameter.Yes)
         End Get
@@ -238,7 +238,7 @@ Category("Video Parameters"), _
         Get
             Return GetViewState(Of ControlsVisibilityParameter)("ControlsVisibility", WebControls.ControlsVisibilityParameter.Show)
         End Get
-        Set(ByVal value As Global.Evbevio.Web.UI.WebControls.ControlsVisibilityParameter)
+        Set(ByVal value As ControlsVisibilityParameter)
             ViewState("ControlsVisibility") = value
             OnUrlChanged()
         End Set
@@ -383,7 +383,7 @@ Category("Video Parameters"), _
         Get
             Return GetViewState(Of AspectRatio)("Aspect", WebControls.AspectRatio.R16_9)
         End Get
-        Set(ByVal value As Global.Evbevio.Web.UI.WebControls.AspectRatio)
+        Set(ByVal value As AspectRatio)
             ' Rejects integers cast to AspectRatio that are not declared members.
             If Not [Enum].IsDefined(GetType(AspectRatio), value) Then
                 Throw New System.ComponentModel.InvalidEnumArgumentException("Aspect", value, GetType(AspectRatio))
