@@ -8,25 +8,24 @@ Namespace Design
 
         Public Overrides Sub OnComponentChanged(sender As Object, ce As System.ComponentModel.Design.ComponentChangedEventArgs)
             MyBase.OnComponentChanged(sender, ce)
-            Dim dowork As Boolean
+            Dim refreshHeight As Boolean
             ' A change of the whole component has no member.
             If ce.Member Is Nothing Then Return
             If ce.Member.Name = "Width" Then
-                dowork = True
                 ' Aspect is read through TypeDescriptor because the component is only known as
                 ' Object.
                 Dim aspRatio As AspectRatio = DirectCast(System.ComponentModel.TypeDescriptor.GetProperties(ce.Component).Item("Aspect").GetValue(ce.Component), AspectRatio)
-                dowork = aspRatio <> Web.UI.WebControls.AspectRatio.Free
+                refreshHeight = aspRatio <> Web.UI.WebControls.AspectRatio.Free
             ElseIf ce.Member.Name = "Aspect" Then
                 ' The new value is used because the change may not yet be reflected when this is
                 ' read.
-                dowork = CType(ce.NewValue, AspectRatio) <> Web.UI.WebControls.AspectRatio.Free
+                refreshHeight = CType(ce.NewValue, AspectRatio) <> Web.UI.WebControls.AspectRatio.Free
             End If
-            If dowork Then
+            If refreshHeight Then
                 Dim pd As System.ComponentModel.PropertyDescriptor = System.ComponentModel.TypeDescriptor.GetProperties(ce.Component).Item("Height")
                 ' Reports a Height change so the designer refreshes the value recalculated by the
-                ' control. That call has Member "Height", so dowork stays False and it does not
-                ' recurse.
+                ' control. That call has Member "Height", so refreshHeight stays False and it does
+                ' not recurse.
                 OnComponentChanged(Nothing, New System.ComponentModel.Design.ComponentChangedEventArgs(ce.Component, pd, Nothing, Nothing))
             End If
         End Sub
